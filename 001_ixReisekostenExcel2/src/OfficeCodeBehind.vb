@@ -34,10 +34,10 @@ Public Class OfficeCodeBehind
 		End Try
 	End Function
 
-    Private Sub ThisWorkbook_Open()
+    Private Sub ThisWorkbook_Open() Handles ThisWorkbook.Open
     End Sub
 
-	Private Sub ThisWorkbook_BeforeClose(ByRef Cancel As Boolean)
+	Private Sub ThisWorkbook_BeforeClose(ByRef Cancel As Boolean) Handles ThisWorkbook.BeforeClose
 		' Never blocks closing the workbook.
 		Cancel = False
 	End Sub
@@ -46,7 +46,7 @@ Public Class OfficeCodeBehind
     ''' Order matters: the id returned by the service is needed for both the sheet output and the
     ''' receipt. If the call throws, nothing is written and nothing is printed.
     ''' </summary>
-    Private Sub LinkClick(ByVal Sh As Object, ByVal Target As Microsoft.Office.Interop.Excel.Hyperlink)
+    Private Sub LinkClick(ByVal Sh As Object, ByVal Target As Microsoft.Office.Interop.Excel.Hyperlink) Handles ThisWorkbook.SheetFollowHyperlink
 
         Dim abr As New de.ix.Reisekostenabrechnung
 

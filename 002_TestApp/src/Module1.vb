@@ -3,6 +3,8 @@ Module Module1
 
     Sub Main()
         Testlocal()
+        TestWS()
+        TestWord()
     End Sub
 
     Sub Testlocal()

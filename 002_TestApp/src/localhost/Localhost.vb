@@ -28,11 +28,7 @@ Namespace localhost
             Me.Url = "http://localhost/ix_Reisekosten_Web/ReisekostenService.asmx"
         End Sub
 
-        ''' <summary>
-        ''' Bare style sends abr itself as the body element, with no wrapper element named after the
-        ''' method.
-        ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.reisekosten.example/ReisekostenAbrechnungEinreichen", RequestNamespace:="http://www.reisekosten.example", ResponseNamespace:="http://www.reisekosten.example", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.reisekosten.example/ReisekostenAbrechnungEinreichen", RequestNamespace:="http://www.reisekosten.example", ResponseNamespace:="http://www.reisekosten.example", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ReisekostenAbrechnungEinreichen(ByVal abr As Reisekostenabrechnung) As System.Guid
             Dim results() As Object = Me.Invoke("ReisekostenAbrechnungEinreichen", New Object() {abr})
             ' Invoke returns the response parts in order; the single return value is the Guid at

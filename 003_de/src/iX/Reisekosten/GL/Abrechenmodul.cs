@@ -148,7 +148,7 @@ namespace de.iX.Reisekosten.GL
 			TextBlock+="Klicken Sie auf dne nachfolgenden Link, um den Antrag zu genehmigen!\n";
 			//Link zum Controller
 			TextBlock+="http://localhost/iX_Reisekosten_Web/Genehmigung.aspx?GUID="+Key.ToString()+"\n";			
-			System.Web.Mail.SmtpMail.SmtpServer=SMTPSERVER;
+			System.Web.Mail.SmtpMail.SmtpServer=System.Configuration.ConfigurationManager.AppSettings["SmtpServer"] ?? SMTPSERVER;
 		    // The supervisor address is looked up by Personalnummer, so Vorgesetzer is set only
 		    // for the known personnel numbers.
 		    Mitarbeiter M = new Mitarbeiter(Personalnummer);
@@ -160,6 +160,7 @@ namespace de.iX.Reisekosten.GL
 			//Anlagen
 			System.Web.Mail.MailAttachment MesAnhang = new System.Web.Mail.MailAttachment(DATASTORE+Key.ToString()+".xml", System.Web.Mail.MailEncoding.Base64);
 			Mes.Attachments.Add(MesAnhang);
+			System.Web.Mail.SmtpMail.Send(Mes);
 			// The returned key is the only handle to the stored file, and GetByID needs it to
 			// reload the claim.
 			return Key;

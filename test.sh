@@ -1,0 +1,13 @@
+#!/bin/bash
+# Builds everything, starts the services that the tests need (the web service, the mail server and
+# a display for the message box), runs all tests and stops the services again.
+cd "$(dirname "$0")"
+dotnet build || exit 1
+export REISEKOSTEN_DATEN=$PWD/data
+004_ix_Reisekosten_Web/service start || { 004_ix_Reisekosten_Web/service stop; exit 1; }
+Xvfb :99 2>/dev/null & xvfb=$!
+DISPLAY=:99 dotnet test --no-build
+rc=$?
+kill $xvfb
+004_ix_Reisekosten_Web/service stop
+exit $rc
