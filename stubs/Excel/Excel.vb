@@ -21,15 +21,9 @@ Public Module Host
 End Module
 
 Public Class Application
-    Private text As Object
-
     ''' <summary>Excel shows it to the user; here it goes to the console.</summary>
-    Public Property StatusBar As Object
-        Get
-            Return text
-        End Get
+    Public WriteOnly Property StatusBar As Object
         Set(ByVal value As Object)
-            text = value
             Console.WriteLine(value)
         End Set
     End Property

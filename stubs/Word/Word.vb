@@ -35,7 +35,7 @@ Public Class Document
     Friend ReadOnly Inhalt As New System.Text.StringBuilder
 
     Public Sub PrintOut()
-        Console.Write(Inhalt.ToString())
+        Console.WriteLine(Inhalt.ToString())
     End Sub
 End Class
 
