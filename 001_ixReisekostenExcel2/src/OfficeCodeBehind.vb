@@ -128,55 +128,58 @@ Public Class OfficeCodeBehind
 
         ' Starts a separate Word instance for each receipt. It is closed again below.
         Dim wordApp As Microsoft.Office.Interop.Word.Application = New Microsoft.Office.Interop.Word.ApplicationClass
-        wordApp.Visible = True
-        Dim docs As Microsoft.Office.Interop.Word.Documents = wordApp.Documents
-        Dim doc As Microsoft.Office.Interop.Word.Document = docs.Add()
-        With wordApp
-            .Selection.Font.Name = "Arial"
-            .Selection.Font.Size = 10
-            .Selection.TypeText("Beispiel-Verlag")
-            .Selection.TypeParagraph()
-            .Selection.Font.Size = 18
-            .Selection.TypeText("Quittung für Reisekostenübermittlung")
-            .Selection.TypeParagraph()
-            'border
-            .Selection.MoveUp(Microsoft.Office.Interop.Word.WdUnits.wdLine, 1, 0)
-            With .Selection.Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderBottom)
-                .LineStyle = wordApp.Options.DefaultBorderLineStyle
-                .LineWidth = wordApp.Options.DefaultBorderLineWidth
-                .Color = wordApp.Options.DefaultBorderColor
+        Try
+            wordApp.Visible = True
+            Dim docs As Microsoft.Office.Interop.Word.Documents = wordApp.Documents
+            Dim doc As Microsoft.Office.Interop.Word.Document = docs.Add()
+            With wordApp
+                .Selection.Font.Name = "Arial"
+                .Selection.Font.Size = 10
+                .Selection.TypeText("Beispiel-Verlag")
+                .Selection.TypeParagraph()
+                .Selection.Font.Size = 18
+                .Selection.TypeText("Quittung für Reisekostenübermittlung")
+                .Selection.TypeParagraph()
+                'border
+                .Selection.MoveUp(Microsoft.Office.Interop.Word.WdUnits.wdLine, 1, 0)
+                With .Selection.Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderBottom)
+                    .LineStyle = wordApp.Options.DefaultBorderLineStyle
+                    .LineWidth = wordApp.Options.DefaultBorderLineWidth
+                    .Color = wordApp.Options.DefaultBorderColor
+                End With
+                .Selection.MoveDown(Microsoft.Office.Interop.Word.WdUnits.wdLine, 1)
+
+                ' Typed text inherits the selection font, so the size set for the heading would carry
+                ' over without this reset.
+                .Selection.Font.Size = 10
+
+                .Selection.TypeParagraph()
+                .Selection.TypeText("Folgende Reisekostenabrechnung wurde erfolgreich übermittelt")
+                .Selection.TypeText(":")
+                .Selection.TypeParagraph()
+                .Selection.TypeText("Antragsteller: " & abr.MitarbeiterName)
+                .Selection.TypeParagraph()
+                .Selection.TypeText("Reisegrund: " & abr.ReiseGrund)
+                .Selection.TypeParagraph()
+                .Selection.TypeText("Summe: " & abr.Summe)
+                .Selection.TypeParagraph()
+                .Selection.TypeParagraph()
+                .Selection.Font.Italic = True
+
+                ' Taken again here, so it can differ from the time written to the sheet by the time
+                ' the message box was open.
+                .Selection.TypeText("Eingereicht am: " & Now())
+                .Selection.TypeParagraph()
+                .Selection.TypeText("Bestätigungscode: " & id.ToString())
+
             End With
-            .Selection.MoveDown(Microsoft.Office.Interop.Word.WdUnits.wdLine, 1)
 
-            ' Typed text inherits the selection font, so the size set for the heading would carry
-            ' over without this reset.
-            .Selection.Font.Size = 10
-
-            .Selection.TypeParagraph()
-            .Selection.TypeText("Folgende Reisekostenabrechnung wurde erfolgreich übermittelt")
-            .Selection.TypeText(":")
-            .Selection.TypeParagraph()
-            .Selection.TypeText("Antragsteller: " & abr.MitarbeiterName)
-            .Selection.TypeParagraph()
-            .Selection.TypeText("Reisegrund: " & abr.ReiseGrund)
-            .Selection.TypeParagraph()
-            .Selection.TypeText("Summe: " & abr.Summe)
-            .Selection.TypeParagraph()
-            .Selection.TypeParagraph()
-            .Selection.Font.Italic = True
-
-            ' Taken again here, so it can differ from the time written to the sheet by the time
-            ' the message box was open.
-            .Selection.TypeText("Eingereicht am: " & Now())
-            .Selection.TypeParagraph()
-            .Selection.TypeText("Bestätigungscode: " & id.ToString())
-
-        End With
-
-        ' Printing starts before Quit closes Word.
-        doc.PrintOut()
-
-        wordApp.Quit()
+            ' Printed in the foreground, so Quit waits until the receipt is out.
+            doc.PrintOut(Background:=False)
+        Finally
+            ' The unsaved receipt is closed without asking, also when an automation call fails.
+            wordApp.Quit(SaveChanges:=Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+        End Try
 
         ThisApplication.StatusBar = "Quittung wurde gedruckt fuer: " & id.ToString()
     End Sub

@@ -96,9 +96,9 @@ Module Module1
         End With
 
         ' Prints to the default printer; the document is never saved.
-        doc.PrintOut()
+        doc.PrintOut(Background:=False)
 
-        app.Quit()
+        app.Quit(SaveChanges:=Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
 
     End Sub
 

@@ -46,4 +46,16 @@ public class AbrechenmodulTests
         Assert.Contains("X-RcptTo: erika.musterfrau@firma.example", mail);
         Assert.Matches("Content-Disposition: attachment; filename=.*" + key + ".xml", mail);
     }
+
+    [Fact]
+    public void SaveTempWithoutSupervisorAddressStillReturnsKey()
+    {
+        // 0 has no supervisor, 6789's supervisor has no address.
+        foreach (long nummer in new long[] { 0, 6789 })
+        {
+            Reisekostenabrechnung abr = new Reisekostenabrechnung();
+            abr.Personalnummer = nummer;
+            Assert.Equal(nummer, Reisekostenabrechnung.GetByID(abr.SaveTemp().ToString()).Personalnummer);
+        }
+    }
 }

@@ -8,7 +8,7 @@ Public Class Application
     Public ReadOnly Options As New Options
     Public Selection As Selection
 
-    Public Sub Quit()
+    Public Sub Quit(Optional ByVal SaveChanges As Object = Nothing)
     End Sub
 End Class
 
@@ -34,7 +34,7 @@ End Class
 Public Class Document
     Friend ReadOnly Inhalt As New System.Text.StringBuilder
 
-    Public Sub PrintOut()
+    Public Sub PrintOut(Optional ByVal Background As Object = Nothing)
         Console.WriteLine(Inhalt.ToString())
     End Sub
 End Class
@@ -95,6 +95,10 @@ End Class
 
 Public Enum WdUnits
     wdLine = 5
+End Enum
+
+Public Enum WdSaveOptions
+    wdDoNotSaveChanges = 0
 End Enum
 
 Public Enum WdBorderType

@@ -19,8 +19,14 @@ namespace de.drarerex
             // FileMode.Create overwrites an existing file, and FileShare.None blocks other access
             // while writing.
             FileStream myFileStream = new FileStream(datei, FileMode.Create, FileAccess.Write, FileShare.None);
-            myBinFormatter.Serialize(myFileStream, o);
-            myFileStream.Close();
+            try
+            {
+                myBinFormatter.Serialize(myFileStream, o);
+            }
+            finally
+            {
+                myFileStream.Close();
+            }
         }
 
         public static byte[] Bin_Serialize(object o)
@@ -39,9 +45,14 @@ namespace de.drarerex
         {
             BinaryFormatter myBinFormatter = new BinaryFormatter();
             FileStream myFileStream = new FileStream(datei, FileMode.Open);
-            object o = myBinFormatter.Deserialize(myFileStream);
-            myFileStream.Close();
-            return o;
+            try
+            {
+                return myBinFormatter.Deserialize(myFileStream);
+            }
+            finally
+            {
+                myFileStream.Close();
+            }
         }
 
         public static object Bin_Deserialize(byte[] ba)
@@ -59,8 +70,14 @@ namespace de.drarerex
         {
             SoapFormatter myFormatter = new SoapFormatter();
             FileStream myFileStream = new FileStream(datei, FileMode.Create, FileAccess.Write, FileShare.None);
-            myFormatter.Serialize(myFileStream, o);
-            myFileStream.Close();
+            try
+            {
+                myFormatter.Serialize(myFileStream, o);
+            }
+            finally
+            {
+                myFileStream.Close();
+            }
         }
 
         //XML Deserialisieren
@@ -68,9 +85,14 @@ namespace de.drarerex
         {
             SoapFormatter myFormatter = new SoapFormatter();
             FileStream myFileStream = new FileStream(datei, FileMode.Open);
-            object o = myFormatter.Deserialize(myFileStream);
-            myFileStream.Close();
-            return o;
+            try
+            {
+                return myFormatter.Deserialize(myFileStream);
+            }
+            finally
+            {
+                myFileStream.Close();
+            }
         }		
 
         //XML Serializieren
@@ -81,8 +103,14 @@ namespace de.drarerex
             XmlSerializer serializer = new XmlSerializer(obj.GetType());
             // StreamWriter writes UTF-8 and replaces any existing file at the path.
             StreamWriter outputFile = new StreamWriter(datei);
-            serializer.Serialize(outputFile, obj);
-            outputFile.Close();
+            try
+            {
+                serializer.Serialize(outputFile, obj);
+            }
+            finally
+            {
+                outputFile.Close();
+            }
         }
 
         //XML Deserialisieren
@@ -90,9 +118,14 @@ namespace de.drarerex
         {
             StreamReader sr = new StreamReader(datei);
             XmlSerializer serializer = new XmlSerializer(t);
-            object ret = serializer.Deserialize(sr);
-            sr.Close();
-            return ret;
+            try
+            {
+                return serializer.Deserialize(sr);
+            }
+            finally
+            {
+                sr.Close();
+            }
         }
 
         /// <summary>

@@ -149,9 +149,11 @@ namespace de.iX.Reisekosten.GL
 			//Link zum Controller
 			TextBlock+="http://localhost/iX_Reisekosten_Web/Genehmigung.aspx?GUID="+Key.ToString()+"\n";			
 			System.Web.Mail.SmtpMail.SmtpServer=System.Configuration.ConfigurationManager.AppSettings["SmtpServer"] ?? SMTPSERVER;
-		    // The supervisor address is looked up by Personalnummer, so Vorgesetzer is set only
-		    // for the known personnel numbers.
+		    // The supervisor address is looked up by Personalnummer. Without a known supervisor
+		    // address no mail is sent, and the stored claim is still returned under its key.
 		    Mitarbeiter M = new Mitarbeiter(Personalnummer);
+		    if (M.Vorgesetzer == null || M.Vorgesetzer.EMail == null)
+		        return Key;
 			System.Web.Mail.MailMessage Mes = new System.Web.Mail.MailMessage();
 			Mes.From= "Reisekosten@firma.example";
 			Mes.To=M.Vorgesetzer.EMail;
