@@ -32,12 +32,12 @@ namespace de.drarerex
         public static byte[] Bin_Serialize(object o)
         {
             BinaryFormatter myBinFormatter = new BinaryFormatter();
-            MemoryStream myFileStream = new MemoryStream();
-            myBinFormatter.Serialize(myFileStream, o);
+            MemoryStream myMemoryStream = new MemoryStream();
+            myBinFormatter.Serialize(myMemoryStream, o);
             // ToArray stays valid after a MemoryStream is closed, so the full byte content is
             // still returned.
-            myFileStream.Close();
-            return myFileStream.ToArray();
+            myMemoryStream.Close();
+            return myMemoryStream.ToArray();
         }
 
         //Binär Deserialisieren
@@ -58,9 +58,9 @@ namespace de.drarerex
         public static object Bin_Deserialize(byte[] ba)
         {
             BinaryFormatter myBinFormatter = new BinaryFormatter();
-            MemoryStream myFileStream = new MemoryStream(ba);
-            object o = myBinFormatter.Deserialize(myFileStream);
-            myFileStream.Close();
+            MemoryStream myMemoryStream = new MemoryStream(ba);
+            object o = myBinFormatter.Deserialize(myMemoryStream);
+            myMemoryStream.Close();
             return o;
         }
 
