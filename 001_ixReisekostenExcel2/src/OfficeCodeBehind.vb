@@ -48,9 +48,7 @@ Public Class OfficeCodeBehind
     ''' </summary>
     Private Sub LinkClick(ByVal Sh As Object, ByVal Target As Microsoft.Office.Interop.Excel.Hyperlink) Handles ThisWorkbook.SheetFollowHyperlink
 
-        Dim abr As New de.ix.Reisekostenabrechnung
-
-        abr = ErstelleAbrechnungsObjekt()
+        Dim abr As de.ix.Reisekostenabrechnung = ErstelleAbrechnungsObjekt()
         Dim id As Guid = AbrechnungVersenden(abr)
         ErgebnisAusgeben(abr, id)
         QuittungErzeugen(abr, id)
@@ -98,14 +96,12 @@ Public Class OfficeCodeBehind
 
     End Function
 
-    Private Function AbrechnungVersenden(ByVal abr As de.ix.Reisekostenabrechnung)
+    Private Function AbrechnungVersenden(ByVal abr As de.ix.Reisekostenabrechnung) As Guid
         Dim service As New de.ix.ReisekostenService
-        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = CType(ThisWorkbook.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
         ThisApplication.StatusBar = "Abrechnung wird eingereicht fuer: " & abr.MitarbeiterName
         ' Synchronous call that blocks Excel until the service answers. Service or network errors
         ' propagate to LinkClick.
-        Dim id As Guid = service.ReisekostenAbrechnungEinreichen(abr)
-        Return id
+        Return service.ReisekostenAbrechnungEinreichen(abr)
     End Function
 
     Private Sub ErgebnisAusgeben(ByVal abr As de.ix.Reisekostenabrechnung, ByVal id As Guid)
