@@ -64,15 +64,13 @@ namespace de.iX.Reisekosten.GL
         }
     }
 
-    /// <summary>
-    /// XmlInclude lets XmlSerializer recognise ReisekostenPosition items inside the untyped
-    /// Positionen ArrayList when reading and writing.
-    /// </summary>
-    [Serializable, XmlInclude(typeof(ReisekostenPosition))]
 	/// <summary>
 	/// Reisekostenabrechnung
 	/// Diese Klasse speichert alle Daten zu extern gleisteten Reisekosten
 	/// </summary>
+    // XmlInclude lets XmlSerializer recognise ReisekostenPosition items inside the untyped
+    // Positionen ArrayList when reading and writing.
+    [Serializable, XmlInclude(typeof(ReisekostenPosition))]
 	public class Reisekostenabrechnung
 	{			
 		#region Properties
