@@ -127,7 +127,7 @@ namespace de.iX.Reisekosten.GL
 		}
 
 		/// <summary>
-		/// Nach dem Anlegen wird die Reisekosten-Abrechnung vor Genehmigung zwischengespeichert und eine E-Mail an die übergeordnete Instanz vorbereitet.
+		/// Nach dem Anlegen wird die Reisekosten-Abrechnung vor Genehmigung zwischengespeichert und eine E-Mail an die übergeordnete Instanz versendet.
 		/// </summary>
 		/// <returns></returns>
 		public System.Guid SaveTemp()
